@@ -23,7 +23,12 @@ Public Class Form1
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
-        Export_Data()
+        Try
+            Export_Data()
+        Catch ex As Exception
+            ToolStripStatusLabel1.Text = ex.Message
+            Exit Sub
+        End Try
 
 
         ToolStripStatusLabel1.Text = "Dokument-Export"
@@ -32,15 +37,16 @@ Public Class Form1
         ToolStripProgressBar1.Value = 1
         ToolStripProgressBar1.Maximum = dsDaten.Tables(0).Rows.Count + 1
         Application.DoEvents()
+        Dim NotSaved As Integer = 0
         If ComboBox1.Text = "GRC_Export_5_Dokumente" Then
             For Each dArray As DataRow In dsDaten.Tables(0).Rows
-                Get_Dokument(dArray.Item(0), dArray.Item("Filename"))
+                If Get_Dokument(dArray.Item(0), dArray.Item("Filename")) = "" Then NotSaved += 1
                 ToolStripProgressBar1.Value += 1
                 Application.DoEvents()
             Next
         End If
         ToolStripProgressBar1.Value = dsDaten.Tables(0).Rows.Count + 1
-        ToolStripStatusLabel1.Text = "Done"
+        ToolStripStatusLabel1.Text = If(NotSaved = 0, "Done", NotSaved & " document(s) not saved")
     End Sub
 
     Sub Export_Data()
@@ -82,7 +88,7 @@ Public Class Form1
 
     End Sub
     ''' <summary>
-    ''' Errors are caught and dropped; dsDaten then holds whatever was filled before the failure.
+    ''' Errors are passed on to the caller; dsDaten then holds whatever was filled before the failure.
     ''' </summary>
     Sub Get_Tabledata(tablename As String, Optional wherestatement As String = "", Optional SQL As String = "", Optional args As String = "", Optional SP As Boolean = False, Optional SP_Params As DataTable = Nothing)
         If SP Then
@@ -129,6 +135,7 @@ Public Class Form1
             dadaten.Fill(dsDaten, tablename)
         Catch ex As Exception
             Dim n As Integer = 1
+            Throw
         End Try
     End Sub
     Public Sub DatatableToXml(ByRef ds As DataSet, filename As String)
@@ -155,8 +162,11 @@ Public Class Form1
 
                 Dim col As DataColumn
                 For Each col In table.Columns
-                    ' DBNull values append as empty fields.
-                    builder.Append(sep).Append(dr(col.ColumnName))
+                    ' DBNull values append as empty fields. A value holding the separator, a quote or a
+                    ' line break is put in quotes, with its quotes doubled.
+                    Dim value As String = dr(col.ColumnName).ToString
+                    If value.IndexOfAny((sepChar & """" & vbCr & vbLf).ToCharArray) >= 0 Then value = """" & value.Replace("""", """""") & """"
+                    builder.Append(sep).Append(value)
                     sep = sepChar
                 Next
                 writer.WriteLine(builder.ToString())
@@ -199,7 +209,7 @@ Public Class Form1
             Dim dLength As Long = UBound(arrBytes) + 1
             Filename = Filename + aRow.Item(6)
 
-            Dim FrmFile As New System.IO.FileStream(Filename, IO.FileMode.OpenOrCreate, System.IO.FileAccess.Write)
+            Dim FrmFile As New System.IO.FileStream(Filename, IO.FileMode.Create, System.IO.FileAccess.Write)
             FrmFile.Write(arrBytes, 0, dLength)
             FrmFile.Close()
             FrmFile = Nothing

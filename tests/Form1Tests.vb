@@ -39,7 +39,7 @@ Public Class Form1Tests
             Assert.Equal("Done", form.ToolStripStatusLabel1.Text)
             Dim csv As Byte() = IO.File.ReadAllBytes(Folder & "Export_Dokument.csv")
             Assert.Equal({&HEF, &HBB, &HBF}, csv.Take(3).Select(Function(b) CInt(b)))
-            Assert.Equal({"DokumentNr;Titel;Dateiname", "1;Richtlinie;richtlinie.txt", "2;Risikobericht;risiken.csv"},
+            Assert.Equal({"DokumentNr;Titel;Dateiname", "1;Richtlinie;richtlinie.txt", "2;""Risiken; """"Q4"""""";risiken.csv"},
                          Text.Encoding.UTF8.GetString(csv, 3, csv.Length - 3).Split({Environment.NewLine}, StringSplitOptions.RemoveEmptyEntries))
             Using book As New ClosedXML.Excel.XLWorkbook(Folder & "Export_Dokument.xlsx")
                 Dim sheet = book.Worksheet(1)
@@ -50,15 +50,25 @@ Public Class Form1Tests
             End Using
             Dim xml As New DataSet
             xml.ReadXml(Folder & "Export_Dokument.xml")
-            Assert.Equal("Risikobericht", xml.Tables("Export_Dokument").Rows(1)("Titel"))
+            Assert.Equal("Risiken; ""Q4""", xml.Tables("Export_Dokument").Rows(1)("Titel"))
             Assert.DoesNotContain("DocImage", IO.File.ReadAllText(Folder & "Export_Dokument.xml"))
         End Using
     End Sub
 
     <Fact>
+    Sub Export_ShowsWhyTheViewCannotBeRead()
+        Using form = Export("Keine_View")
+            ' Under Mono the exception's message repeats the server's text, so only its start is compared.
+            Assert.StartsWith("Invalid object name 'Keine_View'.", form.ToolStripStatusLabel1.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Sub Export_SavesTheDocumentsOfTheListedRows()
+        ' A longer file from an earlier export is replaced; row 3 lists a document that Dokument lacks.
+        IO.File.WriteAllText(Folder & "Dokumente/2_risiken.csv", New String("X"c, 200))
         Using form = Export("GRC_Export_5_Dokumente")
-            Assert.Equal("Done", form.ToolStripStatusLabel1.Text)
+            Assert.Equal("1 document(s) not saved", form.ToolStripStatusLabel1.Text)
             Assert.Equal("Risiko;Stufe" & vbLf & "Ausfall;hoch" & vbLf, IO.File.ReadAllText(Folder & "Dokumente/2_risiken.csv"))
             Assert.Equal({"1_richtlinie.txt", "2_risiken.csv"}, IO.Directory.GetFiles(Folder & "Dokumente").Select(Function(f) IO.Path.GetFileName(f)).OrderBy(Function(f) f))
         End Using
