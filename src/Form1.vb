@@ -155,6 +155,7 @@ Public Class Form1
             Next
             writer.WriteLine(builder.ToString())
 
+            Dim quoteChars As Char() = (sepChar & """" & vbCr & vbLf).ToCharArray
             Dim dr As DataRow
             For Each dr In table.Rows
                 sep = ""
@@ -165,7 +166,7 @@ Public Class Form1
                     ' DBNull values append as empty fields. A value holding the separator, a quote or a
                     ' line break is put in quotes, with its quotes doubled.
                     Dim value As String = dr(col.ColumnName).ToString
-                    If value.IndexOfAny((sepChar & """" & vbCr & vbLf).ToCharArray) >= 0 Then value = """" & value.Replace("""", """""") & """"
+                    If value.IndexOfAny(quoteChars) >= 0 Then value = """" & value.Replace("""", """""") & """"
                     builder.Append(sep).Append(value)
                     sep = sepChar
                 Next
