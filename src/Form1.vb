@@ -39,8 +39,8 @@ Public Class Form1
         Application.DoEvents()
         Dim NotSaved As Integer = 0
         If ComboBox1.Text = "GRC_Export_5_Dokumente" Then
-            For Each dArray As DataRow In dsDaten.Tables(0).Rows
-                If Get_Dokument(dArray.Item(0), dArray.Item("Filename")) = "" Then NotSaved += 1
+            For Each dr As DataRow In dsDaten.Tables(0).Rows
+                If Get_Dokument(dr.Item(0), dr.Item("Filename")) = "" Then NotSaved += 1
                 ToolStripProgressBar1.Value += 1
                 Application.DoEvents()
             Next
