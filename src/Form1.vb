@@ -91,9 +91,6 @@ Public Class Form1
     ''' Errors are passed on to the caller; dsDaten then holds whatever was filled before the failure.
     ''' </summary>
     Sub Get_Tabledata(tablename As String, Optional wherestatement As String = "", Optional SQL As String = "", Optional args As String = "", Optional SP As Boolean = False, Optional SP_Params As DataTable = Nothing)
-        If SP Then
-        End If
-
         Try
             dsDaten.Clear()
             dsDaten.Tables.Clear()
@@ -134,7 +131,6 @@ Public Class Form1
             End If
             dadaten.Fill(dsDaten, tablename)
         Catch ex As Exception
-            Dim n As Integer = 1
             Throw
         End Try
     End Sub
@@ -207,11 +203,10 @@ Public Class Form1
             adp_PDF.Fill(dspdf, "Dokument")
             Dim aRow As DataRow = dspdf.Tables(0).Rows(0)
             Dim arrBytes As Byte() = aRow.Item(16)
-            Dim dLength As Long = UBound(arrBytes) + 1
             Filename = Filename + aRow.Item(6)
 
             Dim FrmFile As New System.IO.FileStream(Filename, IO.FileMode.Create, System.IO.FileAccess.Write)
-            FrmFile.Write(arrBytes, 0, dLength)
+            FrmFile.Write(arrBytes, 0, arrBytes.Length)
             FrmFile.Close()
             FrmFile = Nothing
         Catch ex As Exception
